@@ -2,7 +2,7 @@ Option Explicit On
 ''' <summary>
 ''' These Declare statements name no charset, so any String arguments are marshalled as ANSI.
 ''' </summary>
-Module USB3105ARSV
+Public Module USB3105ARSV
 
 	''' <summary>
 	''' The DLL receives these values as plain Integers, so they must not be renumbered.
