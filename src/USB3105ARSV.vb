@@ -35,6 +35,7 @@ Public Module USB3105ARSV
 	''' DLL writes into them is visible to the caller.
 	''' </summary>
 	Declare Function USB3105A_DEV_Find Lib "USB3105A.dll" (ByVal bLgcIdxList() As Integer, ByVal bPhysIdxList() As Integer, ByVal bUsedList() As Integer, ByVal nDemandCnt As UInteger, ByRef pFoundCnt As UInteger) As Boolean
+	Declare Function USB3105A_DEV_Create Lib "USB3105A.dll" (ByVal nDevIdx As UInteger) As IntPtr
 	Declare Function USB3105A_AI_IsCaled Lib "USB3105A.dll" (ByVal hDevice As IntPtr, ByRef pCaled As Integer) As Boolean
 	Declare Function USB3105A_AI_SelfCal Lib "USB3105A.dll" (ByVal hDevice As IntPtr) As Boolean
 	Declare Function USB3105A_AO_IsCaled Lib "USB3105A.dll" (ByVal hDevice As IntPtr, ByRef pCaled As Integer) As Boolean
