@@ -27,9 +27,9 @@ Public Class Tests
 
 	<Fact> Sub FindListsTheDevicesAndWhichAreInUse()
 		Dim lgc(2), phys(2), used(2) As Integer, found As UInteger
-		USB3105A_DEV_Create(0)
+		USB3105A_DEV_SetPhysIdx(USB3105A_DEV_Create(0), 9)
 		Assert.True(USB3105A_DEV_Find(lgc, phys, used, 3, found) And found = 2)
-		Assert.Equal({0, 1, 0, 1}, {lgc(0), lgc(1), lgc(2), used(0)})
+		Assert.Equal({0, 1, 0, 9, 1}, {lgc(0), lgc(1), lgc(2), phys(0), used(0)})
 	End Sub
 
 	<Fact> Sub ConfigDialogAnswersOnlyForAnOpenedDevice()
