@@ -47,16 +47,16 @@ Public Module USB3105ARSV
 	Declare Function USB3105A_DEV_GetUserPID Lib "USB3105A.dll" (ByVal hDevice As IntPtr, ByRef pUserPID As UInteger) As Boolean
 	Declare Function USB3105A_DEV_SetUserPID Lib "USB3105A.dll" (ByVal hDevice As IntPtr, ByVal nUserPID As UInteger) As Boolean
 	Declare Function USB3105A_DEV_GetPowerMode Lib "USB3105A.dll" (ByVal hDevice As IntPtr, ByRef pPowerMode As UInteger) As Boolean
-	Declare Function USB3105A_FILE_Create Lib "USB3105A.dll" (ByRef strFileName As String, ByVal nOptMode As Integer) As IntPtr
-	Declare Function USB3105A_FILE_Read Lib "USB3105A.dll" (ByVal hFile As IntPtr, ByRef pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
-	Declare Function USB3105A_FILE_Write Lib "USB3105A.dll" (ByVal hFile As IntPtr, ByRef pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
+	Declare Function USB3105A_FILE_Create Lib "USB3105A.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal strFileName As String, ByVal nOptMode As Integer) As IntPtr
+	Declare Function USB3105A_FILE_Read Lib "USB3105A.dll" (ByVal hFile As IntPtr, ByVal pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
+	Declare Function USB3105A_FILE_Write Lib "USB3105A.dll" (ByVal hFile As IntPtr, ByVal pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
 	Declare Function USB3105A_FILE_GetLength Lib "USB3105A.dll" (ByVal hFile As IntPtr) As ULong
 	''' <summary>
 	''' nOffsetBytes is a signed 64-bit value, so it can be negative. nBaseMode takes one of the
 	''' USB3105A_FILE_BASEMODE_* values.
 	''' </summary>
 	Declare Function USB3105A_FILE_SetOffset Lib "USB3105A.dll" (ByVal hFile As IntPtr, ByVal nOffsetBytes As Long, ByVal nBaseMode As Integer) As Boolean
-	Declare Function USB3105A_FILE_GetDiskFreeBytes Lib "USB3105A.dll" (ByRef strDiskName As String) As ULong
+	Declare Function USB3105A_FILE_GetDiskFreeBytes Lib "USB3105A.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal strDiskName As String) As ULong
 	Declare Function USB3105A_FILE_Release Lib "USB3105A.dll" (ByVal hFile As IntPtr) As Boolean
 	Declare Function USB3105A_AUX_kbhit Lib "USB3105A.dll" () As Boolean
 	Declare Function USB3105A_AUX_getch Lib "USB3105A.dll" () As Byte

@@ -49,10 +49,10 @@ int USB3105A_DEV_GetPowerMode(void *h, unsigned *v) { DEV; *v = 1; return 1; }
 /* A file handle is the file descriptor plus one. */
 #define FD(h) ((int)(long)(h) - 1)
 
-void *USB3105A_FILE_Create(char **name, int mode)
+void *USB3105A_FILE_Create(char *name, int mode)
 {
 	static const int flags[] = { 0, O_CREAT | O_EXCL, O_CREAT | O_TRUNC, 0, O_CREAT };
-	return (void *)(long)(mode < 1 || mode > 4 ? 0 : open(*name, O_RDWR | flags[mode], 0666) + 1);
+	return (void *)(long)(mode < 1 || mode > 4 ? 0 : open(name, O_RDWR | flags[mode], 0666) + 1);
 }
 
 unsigned USB3105A_FILE_Read(void *h, void *buf, unsigned n) { ssize_t r = read(FD(h), buf, n); return r < 0 ? 0 : r; }
@@ -63,7 +63,7 @@ int USB3105A_FILE_SetOffset(void *h, long long off, unsigned base) { return base
 
 unsigned long long USB3105A_FILE_GetLength(void *h) { struct stat s; return fstat(FD(h), &s) ? 0 : s.st_size; }
 
-unsigned long long USB3105A_FILE_GetDiskFreeBytes(char **path) { struct statvfs s; return statvfs(*path, &s) ? 0 : s.f_bavail * s.f_frsize; }
+unsigned long long USB3105A_FILE_GetDiskFreeBytes(char *path) { struct statvfs s; return statvfs(path, &s) ? 0 : s.f_bavail * s.f_frsize; }
 int USB3105A_FILE_Release(void *h) { return close(FD(h)) == 0; }
 
 /* Standard input; a terminal is read key by key, without echo. */

@@ -57,14 +57,12 @@ Public Class Tests
 	End Sub
 
 	<Fact> Sub DataFileIsReadBackFromAnyOffset()
-		Dim path = IO.Path.GetTempFileName(), data As IntPtr() = {1, 2}, back(1) As IntPtr
+		Dim path = IO.Path.GetTempFileName(), data = Marshal.StringToHGlobalAnsi("01234567")
 		Dim f = USB3105A_FILE_Create(path, USB3105A_FILE_OPTMODE_CREATE_ALWAYS)
-		Assert.True(USB3105A_FILE_Write(f, data(0), 16) = 16 And USB3105A_FILE_Release(f))
+		Assert.True(USB3105A_FILE_Write(f, data, 8) = 8 And USB3105A_FILE_Release(f))
 		f = USB3105A_FILE_Create(path, USB3105A_FILE_OPTMODE_OPEN_EXISTING)
-		Assert.True(USB3105A_FILE_Read(f, back(0), 16) = 16 And USB3105A_FILE_GetLength(f) = 16)
-		Assert.Equal(data, back)
-		Assert.True(USB3105A_FILE_SetOffset(f, -8, USB3105A_FILE_BASEMODE_END) And USB3105A_FILE_Read(f, back(0), 9) = 8)
-		Assert.Equal(data(1), back(0))
+		Assert.True(USB3105A_FILE_GetLength(f) = 8 And USB3105A_FILE_SetOffset(f, -4, USB3105A_FILE_BASEMODE_END) And USB3105A_FILE_Read(f, data, 5) = 4)
+		Assert.Equal("45674567", Marshal.PtrToStringAnsi(data))
 	End Sub
 
 	<Fact> Sub DiskFreeBytesAreThoseOfThePathsDisk()
