@@ -5,10 +5,10 @@ Public Class Tests
 		Dim unit, auto As Integer, name(3) As Byte
 		Dim t = USB3105A_AUX_GetCPUTime(USB3105A_UNIT_TYPE_MS, unit, name(0))
 		Assert.True(USB3105A_AUX_DelayTime(20000) And USB3105A_AUX_GetCPUTime(USB3105A_UNIT_TYPE_MS, unit, name(0)) - t >= 20)
-		Assert.Equal({2, 109, 115, 0}, {unit, name(0), name(1), name(2)})
+		Assert.Equal({USB3105A_UNIT_TYPE_MS, 109, 115, 0}, {unit, name(0), name(1), name(2)})
 		t = USB3105A_AUX_GetCPUTime(USB3105A_UNIT_TYPE_AUTO, auto, name(0))
 		Assert.InRange(USB3105A_AUX_GetCPUTime(auto, unit, name(0)), Math.Max(t, 1), t * 1.01)
-		Assert.True(auto = 6 OrElse USB3105A_AUX_GetCPUTime(auto + 1, unit, name(0)) < 1)
+		Assert.True(auto = USB3105A_UNIT_TYPE_D OrElse USB3105A_AUX_GetCPUTime(auto + 1, unit, name(0)) < 1)
 	End Sub
 
 	<Fact> Sub KeyboardReadsAWaitingKey()
